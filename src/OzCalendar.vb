@@ -839,10 +839,11 @@ Public Class OzCalendar
     Public Function GetDate(ByVal Pnt As Point) As Date
         Try
             For Cnt As Integer = 0 To MaxCal - 1
-                ' The point is moved from control coordinates into the instance's own coordinates.
-                ' A point on a separator or outside every instance returns _NullDate.
+                ' The point is moved from control coordinates into the instance's picture box
+                ' coordinates, below its title. A point on a separator or outside every instance
+                ' returns _NullDate.
                 If Cals(Cnt).Bounds.Contains(Pnt.X, Pnt.Y) Then
-                    Pnt = New Point(Pnt.X - Cals(Cnt).Location.X, Pnt.Y - Cals(Cnt).Location.Y)
+                    Pnt = New Point(Pnt.X - Cals(Cnt).Location.X, Pnt.Y - Cals(Cnt).Location.Y - Cals(Cnt).Ttl.Height)
                     Return Cals(Cnt)._GetDate(Pnt)
                 End If
             Next
@@ -858,8 +859,9 @@ Public Class OzCalendar
             ' out-of-range index or date returns an empty, all-zero Rectangle.
             If Index <= -1 OrElse Index >= MaxCal OrElse SetDate < Cals(Index)._MinDate OrElse SetDate > Cals(Index)._MaxDate Then Return Nothing
             Rct = Cals(Index)._GetBounds(SetDate)
-            ' The rectangle is moved back from instance coordinates to control coordinates.
-            Rct = New Rectangle(Rct.X + Cals(Index).Location.X, Rct.Y + Cals(Index).Location.Y, Rct.Width, Rct.Height)
+            ' The rectangle is moved back from the instance's picture box coordinates, below its
+            ' title, to control coordinates.
+            Rct = New Rectangle(Rct.X + Cals(Index).Location.X, Rct.Y + Cals(Index).Location.Y + Cals(Index).Ttl.Height, Rct.Width, Rct.Height)
             Return Rct
         Catch ex As Exception
             Debug.WriteLine(ex.ToString)
@@ -1297,7 +1299,8 @@ Public Class OzCalendar
     Private Sub PD_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PD.PrintPage
         Try
             Dim MdfWid, MdfHgh As Integer
-            Using g As System.Drawing.Graphics = e.Graphics
+            ' The page's Graphics is the print controller's, which disposes of it after the page.
+            Dim g As System.Drawing.Graphics = e.Graphics
 
                 With g
                     Dim PrntWidth, PrntHeight As Integer
@@ -1307,23 +1310,19 @@ Public Class OzCalendar
                     ' PageUnit is set before drawing so that the DrawImage rectangle is read in
                     ' millimetres.
                     .PageUnit = Drawing.GraphicsUnit.Millimeter
-                    ' GetHdc and ReleaseHdc must be paired, and the Graphics cannot be drawn on
-                    ' while the handle is held.
-                    Dim hDC As IntPtr = .GetHdc()
-                    ' With the HORZSIZE and VERTSIZE indexes, GetDeviceCaps gives the printable
-                    ' area in millimetres. Taking off 10 leaves room for the 5 mm offset used in
-                    ' DrawImage.
-                    PrntWidth = GetDeviceCaps(hDC, HORZSIZE) - 10
-                    PrntHeight = GetDeviceCaps(hDC, VERTSIZE) - 10
-                    .ReleaseHdc(hDC)
+                    ' The printable area comes in hundredths of an inch and is taken in millimetres;
+                    ' where the printer reports none, as under Mono, the page is taken. Taking off 10
+                    ' leaves room for the 5 mm offset used in DrawImage.
+                    Dim PrntArea As RectangleF = e.PageSettings.PrintableArea
+                    If PrntArea.IsEmpty Then PrntArea = e.PageBounds
+                    PrntWidth = CInt(PrntArea.Width * 0.254) - 10
+                    PrntHeight = CInt(PrntArea.Height * 0.254) - 10
                     Dim PrntImage As New Bitmap(MyClass.ClientRectangle.Width, MyClass.ClientRectangle.Height)
                     PrntGraph = System.Drawing.Graphics.FromImage(PrntImage)
                     Try
-                        Dim hDc1 As IntPtr = PrntGraph.GetHdc
-                        ' This copies the control's window, with all its instances, into a bitmap
-                        ' the size of the client area.
-                        PrintWindow(Me.Handle, hDc1, 0)
-                        PrntGraph.ReleaseHdc(hDc1)
+                        ' This copies the control as shown on screen, with all its instances, into
+                        ' a bitmap the size of the client area.
+                        PrntGraph.CopyFromScreen(Me.PointToScreen(Point.Empty), Point.Empty, PrntImage.Size)
                     Finally
                         If Not PrntGraph Is Nothing Then
                             CType(PrntGraph, IDisposable).Dispose()
@@ -1343,7 +1342,6 @@ Public Class OzCalendar
                     End If
                     .DrawImage(PrntImage, New Rectangle(5, 5, MdfWid, MdfHgh))
                 End With
-            End Using
         Catch ex As Exception
             Debug.WriteLine(ex.ToString)
         End Try
@@ -1351,8 +1349,9 @@ Public Class OzCalendar
 
     Private Sub Cal_PrintRequested(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
-            ' PrintKeyEnabled decides whether a request from any instance prints.
-            If EnbPrt Then PD.Print()
+            ' PrintKeyEnabled decides whether a request from any instance prints; otherwise it is
+            ' handed on to the host.
+            If EnbPrt Then PD.Print() Else RaiseEvent PrintRequested(Me, e)
         Catch ex As Exception
             Debug.WriteLine(ex.ToString)
         End Try

@@ -1401,9 +1401,9 @@ Partial Public Class OzCalendarBase
 
             g = Graphics.FromImage(ForeBMP)
             Try
-                ' The foreground is white with black lines and dark text because _PB_Paint ANDs it
-                ' over the background. White leaves the background pixel unchanged and darker
-                ' pixels darken it.
+                ' The foreground is white with black lines and dark text because _PB_Paint lays it
+                ' over the background with white as its colour key. White leaves the background
+                ' pixel unchanged and the lines and text show over it.
                 g.FillRectangle(Brushes.White, New Rectangle(0, 0, PBW, PBH))
 
                 '縦罫線
@@ -1481,15 +1481,117 @@ Partial Public Class OzCalendarBase
     End Sub
 
     ''' <summary>
+    ''' 背景イメージ(セルの内容)の作成
+    ''' </summary>
+    ''' <param name="AllCell">Trueの場合、全セルを描画する</param>
+    ''' <param name="Dt">描画が必要な日付</param>
+    ''' <remarks></remarks>
+    Private Sub _MakeBackImg(ByVal AllCell As Boolean, ByVal Dt As DateTime)
+        Dim g As Graphics
+        Dim Cel As CellStsStrct
+        Dim Rct As Rectangle
+        Dim DayRct As Rectangle
+        Dim BCol As Color
+        Dim FCol As Color
+        Dim Act As Boolean
+        Dim Hol As Boolean
+
+        Try
+            ' Before _Inz2 has allocated BackBMP, or while _ChgMonth has not built the cells, there
+            ' is nothing to draw on or with.
+            If BackBMP Is Nothing OrElse DctCell.Count = 0 Then Return
+
+            g = Graphics.FromImage(BackBMP)
+            Try
+                g.FillRectangle(New SolidBrush(HdrBCol), New Rectangle(0, 0, PBW, HdrH))
+
+                ' Every cell is drawn, with False too: the per-date setters move ActDt without
+                ' PrvDt, so the cell that lost the active look is not known here.
+                For Each Ky As Integer In DctCell.Keys
+                    Cel = DctCell(Ky)
+                    ' The same rectangle as _GetBounds: the last column and the bottom row take
+                    ' the remainder.
+                    Rct = New Rectangle((Ky Mod 10) * CellW, (Ky \ 10) * CellH + HdrH, _
+                                        If(Ky Mod 10 = 6, PBW - CellW * 6, CellW), If(Ky \ 10 = 5, PBH - CellH * 5 - HdrH, CellH))
+                    DayRct = New Rectangle(Rct.X, Rct.Y, Rct.Width, DayH)
+                    Act = (Cel.Cell_Date = ActDt)
+
+                    '背景色
+                    BCol = Cel.Cell_BackColor
+                    If Not EnbTDBCol AndAlso Cel.Cell_Date = Today AndAlso BCol = TDBCol Then BCol = VldBCol
+                    If EnbActDBCol AndAlso (Act OrElse (SelDts IsNot Nothing AndAlso Array.IndexOf(SelDts, Cel.Cell_Date) > -1)) Then BCol = ActDBCol
+                    g.FillRectangle(New SolidBrush(BCol), Rct)
+
+                    '画像(透過率はIAで適用)
+                    If UseBackImg AndAlso RszBackBMP IsNot Nothing Then
+                        g.DrawImage(RszBackBMP, Rct, Rct.X, Rct.Y, Rct.Width, Rct.Height, GraphicsUnit.Pixel, IA)
+                    End If
+                    If Cel.Cell_RszForeImg IsNot Nothing Then
+                        g.DrawImage(Cel.Cell_RszForeImg, New Rectangle(Rct.X, Rct.Y, Cel.Cell_RszForeImg.Width, Cel.Cell_RszForeImg.Height), _
+                                    0, 0, Cel.Cell_RszForeImg.Width, Cel.Cell_RszForeImg.Height, GraphicsUnit.Pixel, IA)
+                    End If
+                    ' The fill colour is laid again, half transparent, so that it stays visible on
+                    ' a picture.
+                    If ImgOvrCol AndAlso ((UseBackImg AndAlso RszBackBMP IsNot Nothing) OrElse Cel.Cell_RszForeImg IsNot Nothing) Then
+                        g.FillRectangle(New SolidBrush(Color.FromArgb(128, BCol)), Rct)
+                    End If
+
+                    '日付
+                    If Not Cel.Cell_Day_BackColor.IsEmpty Then g.FillRectangle(New SolidBrush(Cel.Cell_Day_BackColor), DayRct)
+                    ' Holidays of the shown month, from Holiday.txt or _SetDateHoliday, take the
+                    ' Sunday colour while HolTxt is on.
+                    Hol = HolTxt AndAlso Cel.Cell_Date.Month = WorkMonth AndAlso (Cel.Cell_Holiday OrElse HoliD.ContainsKey(Cel.Cell_Date))
+                    If Act Then
+                        FCol = ActDCol
+                    ElseIf Hol Then
+                        FCol = SunFCol
+                    Else
+                        FCol = Cel.Cell_Day_ForeColor
+                    End If
+                    Using Fnt As New Font(DayFnt, Cel.Cell_Style)
+                        If UseShdw Then
+                            g.DrawString(Cel.Cell_Date.Day.ToString, Fnt, New SolidBrush(ShdwCol), New Rectangle(DayRct.X + ShdwWid, DayRct.Y + ShdwWid, DayRct.Width, DayRct.Height), SF)
+                        End If
+                        g.DrawString(Cel.Cell_Date.Day.ToString, Fnt, New SolidBrush(FCol), DayRct, SF)
+                    End Using
+
+                    'マーク(L_Mesで計測したフォントで描画)
+                    If Cel.Cell_LeftMrkStr <> "" Then
+                        Dim MrkRct As New Rectangle(Rct.X, Rct.Y, Cel.Cell_LeftMrkW, Cel.Cell_LeftMrkH)
+                        g.FillRectangle(New SolidBrush(Cel.Cell_LeftMrkBCol), MrkRct)
+                        g.DrawString(Cel.Cell_LeftMrkStr, L_Mes.Font, New SolidBrush(Cel.Cell_LeftMrkFCol), MrkRct, SF)
+                    End If
+                    If Cel.Cell_RightMrkStr <> "" Then
+                        Dim MrkRct As New Rectangle(Rct.Right - Cel.Cell_RightMrkW, Rct.Y, Cel.Cell_RightMrkW, Cel.Cell_RightMrkH)
+                        g.FillRectangle(New SolidBrush(Cel.Cell_RightMrkBCol), MrkRct)
+                        g.DrawString(Cel.Cell_RightMrkStr, L_Mes.Font, New SolidBrush(Cel.Cell_RightMrkFCol), MrkRct, SF)
+                    End If
+
+                    '休日名と日付記事(日付の下)
+                    Dim TxtRct As New Rectangle(Rct.X, Rct.Y + DayH, Rct.Width, Rct.Height - DayH)
+                    If Hol AndAlso HoliD.ContainsKey(Cel.Cell_Date) Then
+                        g.DrawString(HoliD(Cel.Cell_Date), TxtFnt, New SolidBrush(SunFCol), TxtRct)
+                    End If
+                    If Cel.Cell_Text <> "" Then
+                        g.DrawString(Cel.Cell_Text, TxtFnt, New SolidBrush(Cel.Cell_Text_ForeColor), TxtRct, SF2)
+                    End If
+                Next
+            Finally
+                If g IsNot Nothing Then g.Dispose()
+            End Try
+
+            PB.Invalidate()
+        Catch ex As Exception
+            Debug.WriteLine(ex.ToString)
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' 初期化
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub _Inz()
         Try
-            ' _controlfp changes the floating-point control word of the calling thread, so the
-            ' setting applies to all code on the UI thread, not only to this control.
-            _controlfp(_MCW_EW, _EM_INVALID)
-
             HdrFnt = New Font("MS UI Gothic", 9)
             DayFnt = New Font("MS UI Gothic", 12)
             TxtFnt = New Font("MS UI Gothic", 9)
@@ -1512,8 +1614,12 @@ Partial Public Class OzCalendarBase
             ' without a _CellLeave.
             PrvPosX = -1
             PrvPosY = -1
-            ' Inzd stops _Inz2 from calling _Inz again; Me_Load still calls it directly.
+            ' Inzd stops _Inz2 and Me_Load from calling _Inz again.
             Inzd = True
+            ' _controlfp changes the floating-point control word of the calling thread, so the
+            ' setting applies to all code on the UI thread, not only to this control. It comes
+            ' last, since where msvcrt.dll lacks it the call throws.
+            _controlfp(_MCW_EW, _EM_INVALID)
         Catch ex As Exception
             Debug.WriteLine(ex.ToString)
         End Try
@@ -1744,10 +1850,6 @@ Partial Public Class OzCalendarBase
         Dim Img As Image
         Dim Sc As IWshRuntimeLibrary.IWshShortcut
         Dim Buf() As Byte
-        Dim FLen As Integer
-        Dim hFile As IntPtr
-        Dim hMap As Integer
-        Dim pView As IntPtr
         Dim MS As MemoryStream
         Dim g As Graphics
 
@@ -1791,30 +1893,16 @@ Partial Public Class OzCalendarBase
                     If _SpiEnb Then Img = _SPI.GetPicture(_ImgFile)
                 Else
                     If Array.IndexOf(_ExtList, Ext) > -1 Then
-                        'ファイルマッピングで読込み
-                        ReDim Buf(0)
-                        ' The file is mapped read-only with read sharing and copied whole into
-                        ' Buf. The image is then decoded from memory, so the file handle is not
-                        ' needed afterwards.
-                        hFile = CreateFile(_ImgFile, GENERIC_READ, FILE_SHARE_READ, 0, OPEN_EXISTING, 0, 0)
-                        If CInt(hFile) = INVALID_HANDLE_VALUE Then Return
-
-                        hMap = CreateFileMapping(CInt(hFile), 0, PAGE_READONLY, 0, 0, "OrgImage")
-                        If hMap <= 0 Then Return
-
-                        FLen = CInt(FileLen(_ImgFile))
-                        pView = MapViewOfFile(hMap, FILE_MAP_READ, 0, 0, FLen)
-                        ReDim Buf(FLen - 1)
-                        System.Runtime.InteropServices.Marshal.Copy(pView, Buf, 0, FLen)
-                        UnmapViewOfFile(pView)
-                        CloseHandle(hMap)
+                        'ファイルを読込み
+                        ' The file is read whole into Buf. The image is then decoded from memory,
+                        ' so the file is not held open afterwards.
+                        Buf = File.ReadAllBytes(_ImgFile)
 
                         ' Image.FromStream needs its stream for as long as the image is used. The
                         ' copy into RqsBackBmp below gives a bitmap that no longer depends on MS
                         ' or on the plug-in's image.
                         MS = New MemoryStream(Buf)
                         Img = Image.FromStream(MS)
-                        CloseHandle(CInt(hFile))
                     End If
                 End If
 
@@ -2212,10 +2300,6 @@ Partial Public Class OzCalendarBase
         Dim FBMP As Bitmap
         Dim Cel As CellStsStrct
         Dim Buf() As Byte
-        Dim FLen As Integer
-        Dim hFile As IntPtr
-        Dim hMap As Integer
-        Dim pView As IntPtr
         Dim MS As MemoryStream
         Dim g As Graphics
 
@@ -2255,24 +2339,11 @@ Partial Public Class OzCalendarBase
                             If _SpiEnb Then Img = _SPI.GetPicture(_ImgFile)
                         Else
                             If Array.IndexOf(_ExtList, Ext) > -1 Then
-                                'ファイルマッピングで読込み
-                                ReDim Buf(0)
-                                hFile = CreateFile(_ImgFile, GENERIC_READ, FILE_SHARE_READ, 0, OPEN_EXISTING, 0, 0)
-                                If CInt(hFile) = INVALID_HANDLE_VALUE Then Return
-
-                                hMap = CreateFileMapping(CInt(hFile), 0, PAGE_READONLY, 0, 0, "OrgImage")
-                                If hMap <= 0 Then Return
-
-                                FLen = CInt(FileLen(_ImgFile))
-                                pView = MapViewOfFile(hMap, FILE_MAP_READ, 0, 0, FLen)
-                                ReDim Buf(FLen - 1)
-                                System.Runtime.InteropServices.Marshal.Copy(pView, Buf, 0, FLen)
-                                UnmapViewOfFile(pView)
-                                CloseHandle(hMap)
+                                'ファイルを読込み
+                                Buf = File.ReadAllBytes(_ImgFile)
 
                                 MS = New MemoryStream(Buf)
                                 Img = Image.FromStream(MS)
-                                CloseHandle(CInt(hFile))
                             End If
                         End If
 
@@ -2570,10 +2641,9 @@ Partial Public Class OzCalendarBase
             ' _ChgMonth at the end of this method resets ActDt to the 1st of the month.
             ActDt = Today
             PB.AllowDrop = True
-            ' _Inz runs here even if a setter already ran it. Fonts, header colours, ActDBCol,
-            ' ActDCol and TDBCol assigned before Load, by the constructor or by a host form, are
-            ' replaced by its defaults.
-            _Inz()
+            ' _Inz runs here only if no setter has run it yet, so fonts, header colours, ActDBCol,
+            ' ActDCol and TDBCol assigned before Load, by the constructor or by a host form, stay.
+            If Not Inzd Then _Inz()
             _Inz2(True)
             YetInz = False  '初期化しました
 
@@ -2888,50 +2958,21 @@ Partial Public Class OzCalendarBase
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub _PB_Paint(ByVal sender As System.Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles PB.Paint
-        Dim g As Graphics
         Try
             ' Nothing is painted until both bitmaps exist, which is after Me_Load.
             If BackBMP Is Nothing OrElse ForeBMP Is Nothing Then Return
 
             '下地を最初にコピー
-            g = Graphics.FromImage(BackBMP)
-            Try
-                Dim addrSrc As IntPtr = g.GetHdc
-                Dim addrDest As IntPtr = e.Graphics.GetHdc
-                ' GetHbitmap creates a new GDI bitmap on every paint. It must be deselected from
-                ' the DC before DeleteObject, and both HDCs must be released before the Graphics
-                ' objects are used again or disposed.
-                Dim bmp As IntPtr = BackBMP.GetHbitmap
-                Dim OldBMP As IntPtr = SelectObject(addrSrc, bmp)
-                ' The background is copied first with SRCCOPY so the foreground can be ANDed onto
-                ' it.
-                BitBlt(addrDest, 0, 0, BackBMP.Width, BackBMP.Height, addrSrc, 0, 0, SRCCOPY)
-                SelectObject(addrSrc, OldBMP)
-                DeleteObject(bmp)
-                g.ReleaseHdc(addrSrc)
-                e.Graphics.ReleaseHdc(addrDest)
-            Finally
-                If g IsNot Nothing Then g.Dispose()
-            End Try
+            e.Graphics.DrawImage(BackBMP, 0, 0, BackBMP.Width, BackBMP.Height)
 
             '前景を後からコピー
-            g = Graphics.FromImage(ForeBMP)
-            Try
-                Dim addrSrc As IntPtr = g.GetHdc
-                Dim addrDest As IntPtr = e.Graphics.GetHdc
-                Dim bmp As IntPtr = ForeBMP.GetHbitmap
-                Dim OldBMP As IntPtr = SelectObject(addrSrc, bmp)
-                ' SRCAND takes the bitwise AND of both pixels per channel. Under white
-                ' (255,255,255) a background pixel (200,150,100) stays the same. Under a black
-                ' line it becomes (0,0,0), and under the blue Saturday label it becomes (0,0,100).
-                BitBlt(addrDest, 0, 0, ForeBMP.Width, ForeBMP.Height, addrSrc, 0, 0, SRCAND)
-                SelectObject(addrSrc, OldBMP)
-                DeleteObject(bmp)
-                g.ReleaseHdc(addrSrc)
-                e.Graphics.ReleaseHdc(addrDest)
-            Finally
-                If g IsNot Nothing Then g.Dispose()
-            End Try
+            ' ForeBMP is white with black lines and dark labels. White is its colour key, so it
+            ' leaves the background as it is, as an AND of the two would, and the lines and
+            ' labels show over it.
+            Using KeyIA As New Imaging.ImageAttributes
+                KeyIA.SetColorKey(Color.White, Color.White)
+                e.Graphics.DrawImage(ForeBMP, New Rectangle(0, 0, ForeBMP.Width, ForeBMP.Height), 0, 0, ForeBMP.Width, ForeBMP.Height, GraphicsUnit.Pixel, KeyIA)
+            End Using
         Catch ex As Exception
             Debug.WriteLine(ex.ToString)
         End Try
@@ -2952,25 +2993,23 @@ Partial Public Class OzCalendarBase
             Dim g As Graphics = e.Graphics
             Try
                 g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
-                ' With millimetre units, page coordinates match HORZSIZE and VERTSIZE, which the
-                ' device reports in millimetres.
+                ' With millimetre units, page coordinates match the printable area, taken in
+                ' millimetres from its hundredths of an inch; where the printer reports none, as
+                ' under Mono, the page is taken.
                 g.PageUnit = GraphicsUnit.Millimeter
+                Dim Area As RectangleF = e.PageSettings.PrintableArea
+                If Area.IsEmpty Then Area = e.PageBounds
 
-                Dim hdc As IntPtr = g.GetHdc
                 ' Subtracting 10 mm and drawing at (5, 5) leaves a 5 mm margin on every side.
-                Dim Width As Integer = GetDeviceCaps(hdc, HORZSIZE) - 10
-                Dim Height As Integer = GetDeviceCaps(hdc, VERTSIZE) - 10
-                g.ReleaseHdc(hdc)
+                Dim Width As Integer = CInt(Area.Width * 0.254) - 10
+                Dim Height As Integer = CInt(Area.Height * 0.254) - 10
 
                 Dim tmpBMP As New Bitmap(Me.ClientRectangle.Width, Me.ClientRectangle.Height)
                 Dim tmpG As Graphics = Graphics.FromImage(tmpBMP)
-                Dim phdc As IntPtr
                 Try
-                    phdc = tmpG.GetHdc
                     ' Captures the control as currently shown, at screen pixel size, instead of
                     ' rendering it again for the printer.
-                    PrintWindow(Me.Handle, phdc, 0)
-                    tmpG.ReleaseHdc(phdc)
+                    tmpG.CopyFromScreen(Me.PointToScreen(Point.Empty), Point.Empty, tmpBMP.Size)
                 Finally
                     If tmpG IsNot Nothing Then tmpG.Dispose()
                 End Try
@@ -2994,7 +3033,8 @@ Partial Public Class OzCalendarBase
 
                 g.DrawImage(tmpBMP, New Rectangle(5, 5, OutWidth, OutHeight))
             Finally
-                If g IsNot Nothing Then g.Dispose()
+                ' The page's Graphics is the print controller's, which disposes of it after the
+                ' page; disposing of it here breaks the page.
             End Try
 
         Catch ex As Exception
