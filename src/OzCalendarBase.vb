@@ -2635,8 +2635,9 @@ Partial Public Class OzCalendarBase
             SelDtCnt = 0
 
             YetInz = True   'まだ初期化してません
-            ' Sets WorkYear and WorkMonth; the cell build this would start is held back by YetInz.
-            _YM = Today.Year * 100 + Today.Month
+            ' Keeps a month set before Load, and gives the current month (0) to a calendar whose
+            ' month nobody set; the cell build this would start is held back by YetInz.
+            _YM = WorkYM
             ShdwWid = 2
             ' _ChgMonth at the end of this method resets ActDt to the 1st of the month.
             ActDt = Today
