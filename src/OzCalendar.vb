@@ -1002,12 +1002,15 @@ Public Class OzCalendar
     Public Sub Clear(ByVal Index As Integer)
         Try
             ' -1 clears every instance. Any other index outside range throws and is only logged.
+            ' Setting the month again builds the cleared cells anew and draws them.
             If Index = -1 Then
                 For Cnt As Integer = 0 To MaxCal - 1
                     Cals(Cnt)._Clear()
+                    Cals(Cnt)._YM = Cals(Cnt)._YM
                 Next
             Else
                 Cals(Index)._Clear()
+                Cals(Index)._YM = Cals(Index)._YM
             End If
         Catch ex As Exception
             Debug.WriteLine(ex.ToString)
