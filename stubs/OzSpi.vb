@@ -15,8 +15,16 @@ Namespace OzSPI
             End Get
         End Property
 
+        ''' <summary>
+        ''' The decoded pixels come back in a new 96 DPI Bitmap, as the plug-ins hand over theirs, so
+        ''' a file that records no resolution still has one.
+        ''' </summary>
         Public Function GetPicture(ByVal FileName As String) As System.Drawing.Image
-            Return System.Drawing.Image.FromStream(New System.IO.MemoryStream(System.IO.File.ReadAllBytes(FileName)))
+            Using Img As System.Drawing.Image = System.Drawing.Image.FromStream(New System.IO.MemoryStream(System.IO.File.ReadAllBytes(FileName)))
+                Dim Bmp As New System.Drawing.Bitmap(Img)
+                Bmp.SetResolution(96, 96)
+                Return Bmp
+            End Using
         End Function
     End Class
 End Namespace
