@@ -1,0 +1,37 @@
+Public Class LayoutTests
+    <Fact>
+    Public Sub LaysOutConsecutiveMonthsSetBeforeShowing()
+        Using H As New Host(Sub(C)
+                                C.MaxColumns = 3 : C.MaxRows = 2 : C.MaxCals = 6
+                                C.MonthOrientation = Orientation.Vertical
+                                C.StartYM = 202411
+                            End Sub)
+            ' StartYM carries past December into the next year.
+            Assert.Equal(New Integer() {202411, 202412, 202501, 202502, 202503, 202504}, Enumerable.Range(0, 6).Select(Function(i) H.Base(i)._YM).ToArray())
+            ' Vertical fills each column top to bottom first.
+            Assert.Equal(H.Base(0).Left, H.Base(1).Left)
+            Assert.True(H.Base(1).Top > H.Base(0).Top)
+            Assert.True(H.Base(2).Left > H.Base(0).Left)
+            Assert.Equal(New Date(2024, 10, 27), H.Cal.MinDate)
+            Assert.Equal(New Date(2025, 5, 10), H.Cal.MaxDate)
+            Assert.Equal(3, H.Cal.GetIndex(202502))
+            Assert.Equal(-1, H.Cal.GetIndex(202505))
+            H.Cal.MonthOrientation = Orientation.Horizontal
+            Assert.Equal(H.Base(0).Top, H.Base(1).Top)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CutsMaxCalsToTheGridAndHidesTheButtonsOfSeveral()
+        Using H As New Host()
+            Dim Buttons As Func(Of Integer, Boolean) = Function(i) H.Base(i).Controls.OfType(Of Button)().Any(Function(B) B.Visible)
+            Assert.True(Buttons(0))
+            H.Cal.MaxColumns = 2
+            H.Cal.MaxCals = 5
+            Assert.Equal(2, H.Cal.MaxCals)
+            H.Cal.ButtonVisible = True
+            Assert.False(H.Cal.ButtonVisible)
+            Assert.False(Buttons(0) OrElse Buttons(1))
+        End Using
+    End Sub
+End Class
