@@ -17,6 +17,9 @@ Public Class DayTests
             H.Cal.ActiveDate = D17
             Assert.Equal("A" & vbCrLf & "B" & vbCrLf & "C", H.Cal.GetText(D10))
             Assert.True(Host.Count(H.Drawn(D10), Color.Lime) > 0)
+            H.Cal.ShowToolTip = True
+            Host.Invoke(H.PB, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, H.At(D10).X, H.At(D10).Y, 0))
+            Assert.Equal(H.Cal.GetText(D10), CType(Host.Field(H.Base, "_TT"), ToolTip).GetToolTip(H.PB))
             H.Cal.ClearText(-1)
             Assert.Equal("", H.Cal.GetText(D10))
             Assert.Equal(0, Host.Count(H.Drawn(D10), Color.Lime))
