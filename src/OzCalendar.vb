@@ -1087,9 +1087,9 @@ Public Class OzCalendar
             ' The instances are rebuilt only when the grid shape or the count changes. A resize or
             ' separator change only moves and sizes the existing ones.
             If MaxRow <> PrvRow OrElse MaxCol <> PrvCol OrElse MaxCal <> PrvCal Then
-                ' When instances are added, PrvYM is reset so the month assignment below runs and
-                ' gives the new instances their _YM.
-                If MaxCal > PrvCal Then PrvYM = 0
+                ' Every instance is built anew, so PrvYM is reset for the month assignment below to
+                ' run and give the new instances their _YM.
+                PrvYM = 0
                 PrvRow = MaxRow : PrvCol = MaxCol : PrvCal = MaxCal
                 For Cnt As Integer = 0 To Cals.Length - 1
                     If Not Cals(Cnt) Is Nothing Then Me.Controls.Remove(Cals(Cnt))

@@ -18,6 +18,9 @@ Public Class LayoutTests
             Assert.Equal(-1, H.Cal.GetIndex(202505))
             H.Cal.MonthOrientation = Orientation.Horizontal
             Assert.Equal(H.Base(0).Top, H.Base(1).Top)
+            ' Fewer columns cut the calendars to four, built anew from StartYM.
+            H.Cal.MaxColumns = 2
+            Assert.Equal(New Integer() {202411, 202412, 202501, 202502}, Enumerable.Range(0, 4).Select(Function(i) H.Base(i)._YM).ToArray())
         End Using
     End Sub
 
