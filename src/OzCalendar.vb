@@ -1159,6 +1159,7 @@ Public Class OzCalendar
                             ._VerticalLineOnly = VLO
                         Else
                             ' VerticalLineOnly, HorizontalLineOnly, GridEnabled
+                            ._GridEnabled = GE
                         End If
                     End With
                     Me.Controls.Add(Cals(Cnt))

@@ -2628,9 +2628,6 @@ Partial Public Class OzCalendarBase
     ''' <remarks></remarks>
     Private Sub Me_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
-            ' Runs while WorkYM is still 0, so _MakeForeImg returns early; the setter is used for
-            ' its line-mode settings.
-            _GridEnabled = True
             ReDim SelDts(0)
             SelDtCnt = 0
 

@@ -2,6 +2,7 @@ Public Class LayoutTests
     <Fact>
     Public Sub LaysOutConsecutiveMonthsSetBeforeShowing()
         Using H As New Host(Sub(C)
+                                C.GridEnabled = False
                                 C.MaxColumns = 3 : C.MaxRows = 2 : C.MaxCals = 6
                                 C.MonthOrientation = Orientation.Vertical
                                 C.StartYM = 202411
@@ -12,6 +13,8 @@ Public Class LayoutTests
             Assert.Equal(H.Base(0).Left, H.Base(1).Left)
             Assert.True(H.Base(1).Top > H.Base(0).Top)
             Assert.True(H.Base(2).Left > H.Base(0).Left)
+            ' GridEnabled off, set before the grid was built, reaches every calendar.
+            Assert.True(Enumerable.Range(0, 6).All(Function(i) Not H.Base(i)._GridEnabled))
             Assert.Equal(New Date(2024, 10, 27), H.Cal.MinDate)
             Assert.Equal(New Date(2025, 5, 10), H.Cal.MaxDate)
             Assert.Equal(3, H.Cal.GetIndex(202502))

@@ -21,6 +21,7 @@ Public Class ShowTests
         Using H As New Host(Sub(C)
                                 C.TodayBackColor = Color.Yellow
                                 C.DateFont = New Font("MS UI Gothic", 20)
+                                C.VerticalLineOnly = True
                             End Sub)
             ' Today is not the active date, whose colour would cover it.
             H.Cal.ActiveDate = Today.AddDays(1)
@@ -29,6 +30,10 @@ Public Class ShowTests
             Dim Cell As Bitmap = H.Drawn(New Date(Today.Year, Today.Month, 1).AddDays(-1))
             Dim Rows As Integer = Enumerable.Range(0, Cell.Height).Count(Function(Y) Enumerable.Range(0, Cell.Width).Any(Function(X) Cell.GetPixel(X, Y).GetBrightness < 0.6))
             Assert.True(Rows > 15, Rows.ToString)
+            ' Vertical lines only: the weekday header's lower edge has no line across the calendar.
+            Dim Shot As Bitmap = H.Shot()
+            Dim Edge As Integer = H.PB.PointToScreen(New Point(0, CInt(Host.Field(H.Base, "HdrH")))).Y - H.Cal.PointToScreen(Point.Empty).Y
+            Assert.True(Enumerable.Range(0, Shot.Width).Count(Function(X) Shot.GetPixel(X, Edge).ToArgb = Color.Black.ToArgb) < 20)
         End Using
     End Sub
 
