@@ -1907,12 +1907,11 @@ Partial Public Class OzCalendarBase
                 End If
 
                 RqsBackBmp = New Bitmap(Img.Width, Img.Height)
-                ' Matching the source resolution makes DrawImage at (0,0) copy pixel for pixel.
-                ' Drawing at a point otherwise scales by the ratio of the two DPI values.
-                RqsBackBmp.SetResolution(Img.HorizontalResolution, Img.VerticalResolution)
+                ' Drawing at the image's own pixel size copies it pixel for pixel, whatever
+                ' resolution it records (Mono reports 0 for BMP files, which SetResolution refuses).
                 g = Graphics.FromImage(RqsBackBmp)
                 Try
-                    g.DrawImage(Img, 0, 0)
+                    g.DrawImage(Img, 0, 0, Img.Width, Img.Height)
                 Finally
                     If g IsNot Nothing Then g.Dispose()
                 End Try
@@ -2348,10 +2347,9 @@ Partial Public Class OzCalendarBase
                         End If
 
                         FBMP = New Bitmap(Img.Width, Img.Height)
-                        FBMP.SetResolution(Img.HorizontalResolution, Img.VerticalResolution)
                         g = Graphics.FromImage(FBMP)
                         Try
-                            g.DrawImage(Img, 0, 0)
+                            g.DrawImage(Img, 0, 0, Img.Width, Img.Height)
                         Finally
                             If g IsNot Nothing Then g.Dispose()
                         End Try

@@ -40,7 +40,7 @@ Public Class PictureTests
     <Fact>
     Public Sub ShowsDayPicturesFromFilesAndShortcutsUnderTheDayColour()
         Using H As New Host(Sub(C) C.StartYM = 202612)
-            H.Cal.SetForeImage(D10, Picture("magenta.png", Color.Magenta, Imaging.ImageFormat.Png))
+            H.Cal.SetForeImage(D10, Picture("magenta.bmp", Color.Magenta, Imaging.ImageFormat.Bmp))
             H.Cal.SetForeImage(D17, Shortcut(Picture("lime.png", Color.Lime, Imaging.ImageFormat.Png)))
             H.Cal.ActiveDate = New Date(2026, 12, 1)
             ' CellImageOverColor lays the day's colour, half transparent, over the picture.
@@ -79,8 +79,8 @@ Public Class PictureTests
             AddHandler H.Cal.DropBackImageFile, Sub(s, e) Dropped.Add(e.CalendarYM & " " & Path.GetFileName(e.CalendarFile))
             Dim Drop As Func(Of String, Point, DragEventArgs) = Function(F, P) New DragEventArgs(New DataObject(DataFormats.FileDrop, New String() {F}), 0, P.X, P.Y, DragDropEffects.Copy, DragDropEffects.Copy)
             Host.Invoke(H.PB, "OnDragDrop", Drop(Picture("magenta.png", Color.Magenta, Imaging.ImageFormat.Png), H.PB.PointToScreen(H.At(D10))))
-            Host.Invoke(H.Title, "OnDragDrop", Drop(Picture("lime.png", Color.Lime, Imaging.ImageFormat.Png), Point.Empty))
-            Assert.Equal(New String() {"10 magenta.png", "202612 lime.png"}, Dropped.ToArray())
+            Host.Invoke(H.Title, "OnDragDrop", Drop(Picture("lime.bmp", Color.Lime, Imaging.ImageFormat.Bmp), Point.Empty))
+            Assert.Equal(New String() {"10 magenta.png", "202612 lime.bmp"}, Dropped.ToArray())
             Assert.True(Host.Count(H.Drawn(D10), Color.Magenta) > 100)
             Assert.True(Host.Count(H.Drawn(D17), Color.Lime) > 100)
         End Using
