@@ -1526,13 +1526,13 @@ Partial Public Class OzCalendarBase
                     If UseBackImg AndAlso RszBackBMP IsNot Nothing Then
                         g.DrawImage(RszBackBMP, Rct, Rct.X, Rct.Y, Rct.Width, Rct.Height, GraphicsUnit.Pixel, IA)
                     End If
-                    If Cel.Cell_RszForeImg IsNot Nothing Then
+                    If Cel.Cell_ForeImg IsNot Nothing Then
                         g.DrawImage(Cel.Cell_RszForeImg, New Rectangle(Rct.X, Rct.Y, Cel.Cell_RszForeImg.Width, Cel.Cell_RszForeImg.Height), _
                                     0, 0, Cel.Cell_RszForeImg.Width, Cel.Cell_RszForeImg.Height, GraphicsUnit.Pixel, IA)
                     End If
                     ' The fill colour is laid again, half transparent, so that it stays visible on
                     ' a picture.
-                    If ImgOvrCol AndAlso ((UseBackImg AndAlso RszBackBMP IsNot Nothing) OrElse Cel.Cell_RszForeImg IsNot Nothing) Then
+                    If ImgOvrCol AndAlso ((UseBackImg AndAlso RszBackBMP IsNot Nothing) OrElse Cel.Cell_ForeImg IsNot Nothing) Then
                         g.FillRectangle(New SolidBrush(Color.FromArgb(128, BCol)), Rct)
                     End If
 
