@@ -1118,6 +1118,7 @@ Public Class OzCalendar
                         ' The instances never print by themselves. Their print requests come to
                         ' Cal_PrintRequested, so the whole grid is printed as one image.
                         ._PrintKeyEnabled = False
+                        ._ActiveDateBackColor = ADBC
                         ._ActiveDateColor = ADC
                         ._AllowImageDrop = AID
                         ._BackImageOuterFit = BIOF
@@ -1128,6 +1129,8 @@ Public Class OzCalendar
                         ._DateShadowColor = DSC
                         ._DateShadowEnabled = DSE
                         ._DoubleClickEnabled = DCE
+                        ._EnableActiveDateBackColor = EADBC
+                        ._EnableTodayBackColor = ETBC
                         ._HeaderBackColor = HBC
                         ._HeaderFont = HF
                         ._HeaderForeColor = HFC
@@ -1136,17 +1139,20 @@ Public Class OzCalendar
                         ._InvalidDateForeColor = IDFC
                         ._InvalidSaturdayForeColor = ISaFC
                         ._InvalidSundayForeColor = ISuFC
+                        ._JHeader = JHdr
                         ._MarkFont = MF
                         ._MultiSelect = MS
                         ._Opacity = Opa
                         ._SaturdayForeColor = SaFC
                         ._ShowToolTip = STT
                         ._SundayForeColor = SuFC
+                        ._SundayStart = SunStr
                         ._TextAlign = TA
                         ._TextFont = TF
                         ._TitleBackColor = TtBC
                         ._TitleFont = TtF
                         ._TitleForeColor = TtFC
+                        ._TodayBackColor = TBC
                         ._ValidDateBackColor = VDBC
                         ._JapaneseCalendar = JCal
                         ' The three line modes are exclusive, and GridEnabled wins if more than
@@ -1232,6 +1238,8 @@ Public Class OzCalendar
         DateShadowColor = Drawing.Color.White
         DateShadowEnabled = False
         DoubleClickEnabled = True
+        EnableActiveDateBackColor = True
+        EnableTodayBackColor = True
         HeaderBackColor = Drawing.Color.LightGray
         HeaderFont = New System.Drawing.Font("MS UI Gothic", 9.0!)
         HeaderForeColor = Drawing.Color.Black
@@ -1240,12 +1248,14 @@ Public Class OzCalendar
         InvalidDateForeColor = Drawing.Color.LightGray
         InvalidSaturdayForeColor = Drawing.Color.MidnightBlue
         InvalidSundayForeColor = Drawing.Color.DarkRed
+        JapaneseHeader = True
         MarkFont = New System.Drawing.Font("MS UI Gothic", 9.0!)
         MultiSelect = False
         Opacity = 100
         SaturdayForeColor = Drawing.Color.Blue
         ShowToolTip = False
         SundayForeColor = Drawing.Color.Red
+        SundayStart = True
         TextAlign = Drawing.ContentAlignment.MiddleCenter
         TextFont = New System.Drawing.Font("MS UI Gothic", 9.0!)
         TitleBackColor = Drawing.Color.Blue

@@ -3,6 +3,7 @@ Public Class LayoutTests
     Public Sub LaysOutConsecutiveMonthsSetBeforeShowing()
         Using H As New Host(Sub(C)
                                 C.GridEnabled = False
+                                C.SundayStart = False : C.TodayBackColor = Color.Yellow
                                 C.MaxColumns = 3 : C.MaxRows = 2 : C.MaxCals = 6
                                 C.MonthOrientation = Orientation.Vertical
                                 C.StartYM = 202411
@@ -13,10 +14,11 @@ Public Class LayoutTests
             Assert.Equal(H.Base(0).Left, H.Base(1).Left)
             Assert.True(H.Base(1).Top > H.Base(0).Top)
             Assert.True(H.Base(2).Left > H.Base(0).Left)
-            ' GridEnabled off, set before the grid was built, reaches every calendar.
-            Assert.True(Enumerable.Range(0, 6).All(Function(i) Not H.Base(i)._GridEnabled))
-            Assert.Equal(New Date(2024, 10, 27), H.Cal.MinDate)
-            Assert.Equal(New Date(2025, 5, 10), H.Cal.MaxDate)
+            ' GridEnabled off, Monday start and today's colour, set before the grid was built, reach
+            ' every calendar.
+            Assert.True(Enumerable.Range(0, 6).All(Function(i) Not H.Base(i)._GridEnabled AndAlso Not H.Base(i)._SundayStart AndAlso H.Base(i)._TodayBackColor = Color.Yellow))
+            Assert.Equal(New Date(2024, 10, 28), H.Cal.MinDate)
+            Assert.Equal(New Date(2025, 5, 11), H.Cal.MaxDate)
             Assert.Equal(3, H.Cal.GetIndex(202502))
             Assert.Equal(-1, H.Cal.GetIndex(202505))
             H.Cal.MonthOrientation = Orientation.Horizontal
@@ -35,6 +37,8 @@ Public Class LayoutTests
             H.Cal.MaxColumns = 2
             H.Cal.MaxCals = 5
             Assert.Equal(2, H.Cal.MaxCals)
+            ' The grid keeps the defaults: Sunday start and the Japanese header.
+            Assert.True(H.Base(1)._SundayStart AndAlso H.Base(1)._JHeader)
             H.Cal.ButtonVisible = True
             Assert.False(H.Cal.ButtonVisible)
             Assert.False(Buttons(0) OrElse Buttons(1))
