@@ -476,7 +476,8 @@ Partial Public Class OzCalendarBase
         End Get
         Set(ByVal value As Integer)
             ' 0 to 100 maps to 0.0 to 1.0, except that 0 becomes 1, fully opaque, and the getter
-            ' then reports 100. With 40, Matrix33 scales every pixel's alpha to 40%.
+            ' then reports 100. With 40, Matrix33 scales every pixel's alpha to 40%. At 1 the
+            ' matrix of an earlier value is cleared, so the pictures are drawn opaque again.
             Opa = CSng(value / 100)
             If Opa = 0 Then Opa = 1
             If Opa <> 1 Then
@@ -486,6 +487,8 @@ Partial Public Class OzCalendarBase
                 CM.Matrix33 = Opa
                 CM.Matrix44 = 1
                 IA.SetColorMatrix(CM)
+            Else
+                IA.ClearColorMatrix()
             End If
             _Inz2(False)
             _MakeBackImg(True, ActDt)

@@ -48,6 +48,11 @@ Public Class PictureTests
             H.Cal.CellImageOverColor = False
             Assert.True(Host.Count(H.Drawn(D10), Color.Magenta) > 100)
             Assert.True(Host.Count(H.Drawn(D17), Color.Lime) > 100)
+            ' Opacity lets the day show through the picture, and 100 makes it opaque again.
+            H.Cal.Opacity = 60
+            Assert.Equal(0, Host.Count(H.Drawn(D17), Color.Lime))
+            H.Cal.Opacity = 100
+            Assert.True(Host.Count(H.Drawn(D17), Color.Lime) > 100)
             ' An empty name takes the day's picture off again.
             H.Cal.SetForeImage(D10, "")
             Assert.Equal(0, Host.Count(H.Drawn(D10), Color.Magenta))
