@@ -2792,6 +2792,9 @@ Partial Public Class OzCalendarBase
             ' Click and DoubleClick carry no position, so _GetCellPos works from the point stored
             ' here.
             MCY = e.Y
+            ' A press, left or right, moves the active date in Click; PrvDt keeps the one it leaves
+            ' so that _ChgActD takes the bold off it.
+            PrvDt = ActDt
 
             wShift = False
             wCtrl = False

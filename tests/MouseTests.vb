@@ -12,8 +12,11 @@ Public Class MouseTests
             AddHandler H.Cal.CellEnter, Sub(s, e) Events.Add("Enter " & e.CellDate.Day)
             AddHandler H.Cal.CellLeave, Sub(s, e) Events.Add("Leave " & e.CellDate.Day)
             AddHandler H.Cal.MouseMove, Sub(s, e) Moved = e.Location
+            Dim Plain As Integer = Host.Count(H.Drawn(D10), Color.Black)
             H.Click(D10)
             H.Click(D11, MouseButtons.Right)
+            ' The 11th, clicked last, took the active date and its bold: the 10th is drawn plain again.
+            Assert.Equal(Plain, Host.Count(H.Drawn(D10), Color.Black))
             Dim P As Point = H.At(D10)
             Host.Invoke(H.PB, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, P.X, P.Y, 0))
             Host.Invoke(H.PB, "OnMouseMove", New MouseEventArgs(MouseButtons.None, 0, H.At(D11).X, P.Y, 0))
