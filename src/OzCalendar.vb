@@ -1171,9 +1171,10 @@ Public Class OzCalendar
                     Me.Controls.Add(Cals(Cnt))
                 Next
                 ' The month buttons are shown only with a single calendar, and only then are their
-                ' three events wired to this control.
-                If MaxCal = 1 AndAlso BV Then
-                    Cals(0)._ButtonVisible = True
+                ' three events wired to this control, also while hidden, for ButtonVisible to show
+                ' them later.
+                If MaxCal = 1 Then
+                    Cals(0)._ButtonVisible = BV
                     AddHandler Cals(0)._NextButtonClick, AddressOf Cal_NextButtonClick
                     AddHandler Cals(0)._PrvButtonClick, AddressOf Cal_PrvButtonClick
                     AddHandler Cals(0)._MonthChanged, AddressOf Cal_MonthChanged
@@ -1273,12 +1274,6 @@ Public Class OzCalendar
         ' grid mode ends up on.
         GridEnabled = True
         ButtonVisible = True
-        ' Every _ReDraw during construction ran while BV was still False, so the button handlers
-        ' were never attached there. They are attached here instead, to the single instance built
-        ' by the first _ReDraw.
-        AddHandler Cals(0)._NextButtonClick, AddressOf Cal_NextButtonClick
-        AddHandler Cals(0)._PrvButtonClick, AddressOf Cal_PrvButtonClick
-        AddHandler Cals(0)._MonthChanged, AddressOf Cal_MonthChanged
     End Sub
     Private Sub Me_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 

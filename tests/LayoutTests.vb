@@ -42,6 +42,13 @@ Public Class LayoutTests
             H.Cal.ButtonVisible = True
             Assert.False(H.Cal.ButtonVisible)
             Assert.False(Buttons(0) OrElse Buttons(1))
+            ' Back to one calendar, buttons shown afterwards move the month and raise their event.
+            Dim Nexts As Integer
+            AddHandler H.Cal.NextButtonClick, Sub(s, e) Nexts += 1
+            H.Cal.MaxCals = 1
+            H.Cal.ButtonVisible = True
+            H.Base.Controls.OfType(Of Button)().Single(Function(B) B.Text = ">").PerformClick()
+            Assert.Equal(1, Nexts)
         End Using
     End Sub
 End Class
