@@ -443,10 +443,11 @@ Public Class OzCalendar
                 ' Every instance whose date range holds the date is updated, which can be more
                 ' than one if ranges overlap. ActiveDateChanged is raised even when no instance
                 ' matches and even when the date is unchanged.
+                ' PrvDt is also set by cell clicks, so the date handed over as non-active may be a
+                ' clicked cell rather than the previous ActiveDate. Every instance that shows it is
+                ' told, also one of another month than the new date.
+                If PrvDt >= Cals(Cnt)._MinDate AndAlso PrvDt <= Cals(Cnt)._MaxDate Then Cals(Cnt)._NonActiveDate = PrvDt
                 If ActDt >= Cals(Cnt)._MinDate AndAlso ActDt <= Cals(Cnt)._MaxDate Then
-                    ' PrvDt is also set by cell clicks, so the date handed over as non-active may
-                    ' be a clicked cell rather than the previous ActiveDate.
-                    If IsDate(PrvDt) Then Cals(Cnt)._NonActiveDate = PrvDt
                     Cals(Cnt)._ActiveDate = ActDt
                 End If
             Next

@@ -771,11 +771,18 @@ Partial Public Class OzCalendarBase
         End Get
         Set(ByVal value As DateTime)
             ForceResetAct = True
-            ' Only a redraw; the cell's style is not changed here.
+            ' The cell loses its bold, and while the date is both NActDt and ActDt, _MakeBackImg
+            ' draws it without the active look: a calendar that handed the active date over to
+            ' another of the grid shows it no longer. _ChgActD ends that with a new active date.
             NActDt = value.Date
             If RvsDctCell.Count > 0 AndAlso RvsDctCell.ContainsKey(NActDt) Then
                 Dim Ky As Integer = RvsDctCell(NActDt)
-                If Ky > -1 Then _MakeBackImg(False, NActDt)
+                If Ky > -1 Then
+                    Dim Cel As CellStsStrct = DctCell(Ky)
+                    Cel.Cell_Style = FontStyle.Regular
+                    DctCell(Ky) = Cel
+                    _MakeBackImg(False, NActDt)
+                End If
             End If
             ForceResetAct = False
         End Set
@@ -1337,6 +1344,8 @@ Partial Public Class OzCalendarBase
         Dim Cel As CellStsStrct
 
         Try
+            ' The new active date shows as active again, also where _NonActiveDate named it.
+            NActDt = Nothing
             ' The previous cell is reset before the active one is bolded, so when PrvDt equals
             ' ActDt the cell ends up bold.
             If RvsDctCell.ContainsKey(PrvDt) Then
@@ -1517,7 +1526,7 @@ Partial Public Class OzCalendarBase
                     Rct = New Rectangle((Ky Mod 10) * CellW, (Ky \ 10) * CellH + HdrH, _
                                         If(Ky Mod 10 = 6, PBW - CellW * 6, CellW), If(Ky \ 10 = 5, PBH - CellH * 5 - HdrH, CellH))
                     DayRct = New Rectangle(Rct.X, Rct.Y, Rct.Width, DayH)
-                    Act = (Cel.Cell_Date = ActDt)
+                    Act = (Cel.Cell_Date = ActDt AndAlso ActDt <> NActDt)
 
                     '背景色
                     BCol = Cel.Cell_BackColor

@@ -21,6 +21,11 @@ Public Class LayoutTests
             Assert.Equal(New Date(2025, 5, 11), H.Cal.MaxDate)
             Assert.Equal(3, H.Cal.GetIndex(202502))
             Assert.Equal(-1, H.Cal.GetIndex(202505))
+            ' The active date moved to another month leaves the calendar that showed it.
+            H.Cal.ActiveDate = New Date(2024, 11, 20)
+            H.Cal.ActiveDate = New Date(2025, 1, 20)
+            Assert.Equal(0, Host.Count(H.Drawn(New Date(2024, 11, 20), 0), Color.Orange))
+            Assert.True(Host.Count(H.Drawn(New Date(2025, 1, 20), 2), Color.Orange) > 50)
             H.Cal.MonthOrientation = Orientation.Horizontal
             Assert.Equal(H.Base(0).Top, H.Base(1).Top)
             ' Fewer columns cut the calendars to four, built anew from StartYM.
