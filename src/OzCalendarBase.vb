@@ -2661,15 +2661,15 @@ Partial Public Class OzCalendarBase
             If IO.File.Exists("Holiday.txt") Then
                 ' Read as code page 932 (Shift_JIS). Each non-empty line is "date name" split on
                 ' single spaces, for example "2024/01/01 元日"; only the first word after the date
-                ' is kept.
+                ' is kept. A line without a name gives the date an empty one, and a repeated date
+                ' keeps its last name.
                 Dim SR As New IO.StreamReader("Holiday.txt", System.Text.Encoding.GetEncoding(932))
                 Dim RL As String
                 Dim SpD() As String        '休日リスト読込み用
 
                 Try
-                    ' A repeated date throws in Dictionary.Add, and a line without a space throws
-                    ' on SpD(1). The Finally closes the file, then the outer Catch skips _ChgMonth
-                    ' and _MakeForeImg, so the grid is not built.
+                    ' A date that does not parse throws. The Finally closes the file, then the
+                    ' outer Catch skips _ChgMonth and _MakeForeImg, so the grid is not built.
                     Do While SR.Peek >= 0
                         RL = Trim$(SR.ReadLine)
                         '空でない場合のみ処理する
@@ -2677,7 +2677,7 @@ Partial Public Class OzCalendarBase
                             '文字列の分割
                             SpD = RL.Split(" ")
                             '追加処理
-                            HoliD.Add(DateValue(SpD(0)), SpD(1))
+                            HoliD(DateValue(SpD(0))) = If(SpD.Length > 1, SpD(1), "")
                         End If
                     Loop
 

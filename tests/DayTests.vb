@@ -89,15 +89,23 @@ Public Class DayTests
 
     <Fact>
     Public Sub DrawsHolidaysFromHolidayTxtAndSetDateHoliday()
-        Using H As New Host(Sub(C) C.StartYM = 202701)
-            Dim Jan11 As New Date(2027, 1, 11), Jan12 As New Date(2027, 1, 12), Jan13 As New Date(2027, 1, 13)
-            H.Cal.SetDateHoliday(Jan13, True)
-            H.Cal.ActiveDate = New Date(2027, 1, 20)
-            Assert.True(Host.Count(H.Drawn(Jan11), Color.Red) > 0)
-            Assert.Equal(0, Host.Count(H.Drawn(Jan12), Color.Red))
-            Assert.True(Host.Count(H.Drawn(Jan13), Color.Red) > 0)
-            H.Cal.HolidayText = False
-            Assert.Equal(0, Host.Count(H.Drawn(Jan11), Color.Red))
-        End Using
+        ' Holiday.txt gets a repeated date and a date without a name; the grid is built all the same.
+        Dim Txt() As Byte = IO.File.ReadAllBytes("Holiday.txt")
+        IO.File.AppendAllText("Holiday.txt", vbCrLf & "2027/01/11 Again" & vbCrLf & "2027/01/14" & vbCrLf)
+        Try
+            Using H As New Host(Sub(C) C.StartYM = 202701)
+                Dim Jan11 As New Date(2027, 1, 11), Jan12 As New Date(2027, 1, 12), Jan13 As New Date(2027, 1, 13)
+                H.Cal.SetDateHoliday(Jan13, True)
+                H.Cal.ActiveDate = New Date(2027, 1, 20)
+                Assert.True(Host.Count(H.Drawn(Jan11), Color.Red) > 0)
+                Assert.Equal(0, Host.Count(H.Drawn(Jan12), Color.Red))
+                Assert.True(Host.Count(H.Drawn(Jan13), Color.Red) > 0)
+                Assert.True(Host.Count(H.Drawn(New Date(2027, 1, 14)), Color.Red) > 0)
+                H.Cal.HolidayText = False
+                Assert.Equal(0, Host.Count(H.Drawn(Jan11), Color.Red))
+            End Using
+        Finally
+            IO.File.WriteAllBytes("Holiday.txt", Txt)
+        End Try
     End Sub
 End Class
