@@ -1814,7 +1814,7 @@ Partial Public Class OzCalendarBase
 
         Try
             ' The last element becomes the active date. An empty array throws on Dt(−1) before
-            ' anything changes. SelDtCnt is not updated by this method.
+            ' anything changes.
             ActDt = Dt(Dt.Length - 1)
             _ChgActD()
 
@@ -1824,6 +1824,8 @@ Partial Public Class OzCalendarBase
             For Idx = 0 To Dt.Length - 1
                 SelDts(Idx) = Dt(Idx)
             Next
+            ' The count follows, so that a later Ctrl-click adds to the whole list.
+            SelDtCnt = Dt.Length
             _MakeBackImg(True, ActDt)
         Catch ex As Exception
             Debug.WriteLine(ex.ToString)

@@ -60,6 +60,11 @@ Public Class MouseTests
             Assert.Equal(Enumerable.Range(0, 5).Select(Function(i) New Date(2026, 12, 29).AddDays(i)).ToArray(), Dates)
             Assert.True(Host.Count(H.Drawn(New Date(2026, 12, 31)), Color.Orange) > 50)
             Assert.Equal(0, Host.Count(H.Drawn(New Date(2026, 12, 28)), Color.Orange))
+            ' Shift with a range selected starts anew, widened from the anchor across the months;
+            ' Ctrl then adds to the whole range.
+            H.Click(New Date(2027, 1, 1), Key:="wShift")
+            H.Click(D10, Key:="wCtrl")
+            Assert.Equal(New Date() {D10}.Concat(Enumerable.Range(0, 4).Select(Function(i) New Date(2026, 12, 29).AddDays(i))).ToArray(), Dates)
         End Using
     End Sub
 
