@@ -1093,11 +1093,11 @@ Public Class OzCalendar
                 PrvYM = 0
                 PrvRow = MaxRow : PrvCol = MaxCol : PrvCal = MaxCal
                 For Cnt As Integer = 0 To Cals.Length - 1
-                    If Not Cals(Cnt) Is Nothing Then Me.Controls.Remove(Cals(Cnt))
+                    If Not Cals(Cnt) Is Nothing Then Me.Controls.Remove(Cals(Cnt)) : Cals(Cnt).Dispose()
                 Next
-                ' The old instances are only removed from Controls. The new ones start from the
-                ' settings copied below, so any per-instance setting added to a property setter
-                ' must also be copied here.
+                ' The old instances are removed from Controls and disposed of. The new ones start
+                ' from the settings copied below, so any per-instance setting added to a property
+                ' setter must also be copied here.
                 ReDim Cals(MaxCal - 1)
                 For Cnt As Integer = 0 To MaxCal - 1
                     Cals(Cnt) = New OzCalendarBase
@@ -1351,6 +1351,7 @@ Public Class OzCalendar
                         MdfWid = Int(ImgOrgWidth * PrntHeight / ImgOrgHeight)
                     End If
                     .DrawImage(PrntImage, New Rectangle(5, 5, MdfWid, MdfHgh))
+                    PrntImage.Dispose()
                 End With
         Catch ex As Exception
             Debug.WriteLine(ex.ToString)
@@ -1410,7 +1411,7 @@ Public Class OzCalendar
             Dim DT As Date = e.CellDates(0) ' 日付
             ' Year 1 is the default Date value, so an unset date is never widened. A list of
             ' several dates, or a single date in the anchor's month, is passed on as sent.
-            If e.CellDates.Length = 1 AndAlso DT.Year <> 1 AndAlso DT.Month <> PrvDt.Month Then
+            If e.CellDates.Length = 1 AndAlso DT.Year <> 1 AndAlso (DT.Month <> PrvDt.Month OrElse DT.Year <> PrvDt.Year) Then
                 If PrvDt < DT Then
                     ' When the click lands in a different month from the anchor PrvDt, the single
                     ' date is widened to every day from the anchor to the click, inclusive. ReDim

@@ -1385,9 +1385,10 @@ Partial Public Class OzCalendarBase
             ' 60) gives column 2, row 2, key 22. A point in the header gives row −1, whose key
             ' does not exist, so the caller's DctCell lookup throws. Flooring puts a boundary
             ' pixel in the cell below or to the right, while _GetDate and _PB_MouseMove put it in
-            ' the cell above or to the left.
-            CX = CInt(Int(MCX / CellW))
-            CY = CInt(Int((MCY - HdrH) / CellH))
+            ' the cell above or to the left. The strip right of the sixth column or below the fifth
+            ' row, wider than a cell from rounding, belongs to the last column or row.
+            CX = Math.Min(CInt(Int(MCX / CellW)), 6)
+            CY = Math.Min(CInt(Int((MCY - HdrH) / CellH)), 5)
             Return New Point(CX, CY)
         Catch ex As Exception
             Debug.WriteLine(ex.ToString)
@@ -1690,6 +1691,7 @@ Partial Public Class OzCalendarBase
             ' With no requested image, the existing RszBackBMP is left as it is.
             If RqsBackBmp Is Nothing Then Return
 
+            If RszBackBMP IsNot Nothing Then RszBackBMP.Dispose()
             RszBackBMP = New Bitmap(PBW, PBH)
             g = Graphics.FromImage(RszBackBMP)
             Try
@@ -1929,6 +1931,8 @@ Partial Public Class OzCalendarBase
                 Finally
                     If g IsNot Nothing Then g.Dispose()
                 End Try
+                Img.Dispose()
+                If MS IsNot Nothing Then MS.Dispose()
                 RqsBackBmp.SetResolution(96, 96)
 
                 ' _Inz2 fixes PBW/PBH and reallocates BackBMP, and _MakeResizeBackBMP uses those
@@ -2367,6 +2371,8 @@ Partial Public Class OzCalendarBase
                         Finally
                             If g IsNot Nothing Then g.Dispose()
                         End Try
+                        Img.Dispose()
+                        If MS IsNot Nothing Then MS.Dispose()
                         FBMP.SetResolution(96, 96)
 
                         Cel.Cell_ForeImg = FBMP
@@ -2715,6 +2721,7 @@ Partial Public Class OzCalendarBase
                 Dim tmpCel As CellStsStrct = DctCell.Item(tmpKey)
                 If tmpCel.Cell_ForeImg IsNot Nothing Then
 
+                    If tmpCel.Cell_RszForeImg IsNot Nothing Then tmpCel.Cell_RszForeImg.Dispose()
                     tmpCel.Cell_RszForeImg = _MakeResizeForeBMP(tmpKey, tmpCel.Cell_ForeImg)
                     DctCell.Item(tmpKey) = tmpCel
                 End If
@@ -3045,6 +3052,7 @@ Partial Public Class OzCalendarBase
                 End If
 
                 g.DrawImage(tmpBMP, New Rectangle(5, 5, OutWidth, OutHeight))
+                tmpBMP.Dispose()
             Finally
                 ' The page's Graphics is the print controller's, which disposes of it after the
                 ' page; disposing of it here breaks the page.
