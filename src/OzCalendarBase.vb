@@ -247,9 +247,9 @@ Partial Public Class OzCalendarBase
     Private Const GENERIC_WRITE = &H40000000
 
     Private Const CREATE_NEW = 1
-    Private Const CREATE_AllowAYS = 2 ' 開く -> 存在したらファイルが切り捨てられる、存在しない場合は新規作成
+    Private Const CREATE_ALWAYS = 2 ' 開く -> 存在したらファイルが切り捨てられる、存在しない場合は新規作成
     Private Const OPEN_EXISTING = 3
-    Private Const OPEN_AllowAYS = 4 ' 既存を開く -> 存在しない場合作成される
+    Private Const OPEN_ALWAYS = 4 ' 既存を開く -> 存在しない場合作成される
 
     Private Const PAGE_READONLY = 2
     Private Const PAGE_READWRITE = 4
