@@ -3010,53 +3010,50 @@ Partial Public Class OzCalendarBase
     ''' <remarks></remarks>
     Private Sub _PD_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles PD.PrintPage
         Try
+            ' The page's Graphics is the print controller's, which disposes of it after the page;
+            ' disposing of it here breaks the page.
             Dim g As Graphics = e.Graphics
+            g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
+            ' With millimetre units, page coordinates match the printable area, taken in
+            ' millimetres from its hundredths of an inch; where the printer reports none, as
+            ' under Mono, the page is taken.
+            g.PageUnit = GraphicsUnit.Millimeter
+            Dim Area As RectangleF = e.PageSettings.PrintableArea
+            If Area.IsEmpty Then Area = e.PageBounds
+
+            ' Subtracting 10 mm and drawing at (5, 5) leaves a 5 mm margin on every side.
+            Dim PrntWidth As Integer = CInt(Area.Width * 0.254) - 10
+            Dim PrntHeight As Integer = CInt(Area.Height * 0.254) - 10
+
+            Dim tmpBMP As New Bitmap(Me.ClientRectangle.Width, Me.ClientRectangle.Height)
+            Dim tmpG As Graphics = Graphics.FromImage(tmpBMP)
             Try
-                g.InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
-                ' With millimetre units, page coordinates match the printable area, taken in
-                ' millimetres from its hundredths of an inch; where the printer reports none, as
-                ' under Mono, the page is taken.
-                g.PageUnit = GraphicsUnit.Millimeter
-                Dim Area As RectangleF = e.PageSettings.PrintableArea
-                If Area.IsEmpty Then Area = e.PageBounds
-
-                ' Subtracting 10 mm and drawing at (5, 5) leaves a 5 mm margin on every side.
-                Dim Width As Integer = CInt(Area.Width * 0.254) - 10
-                Dim Height As Integer = CInt(Area.Height * 0.254) - 10
-
-                Dim tmpBMP As New Bitmap(Me.ClientRectangle.Width, Me.ClientRectangle.Height)
-                Dim tmpG As Graphics = Graphics.FromImage(tmpBMP)
-                Try
-                    ' Captures the control as currently shown, at screen pixel size, instead of
-                    ' rendering it again for the printer.
-                    tmpG.CopyFromScreen(Me.PointToScreen(Point.Empty), Point.Empty, tmpBMP.Size)
-                Finally
-                    If tmpG IsNot Nothing Then tmpG.Dispose()
-                End Try
-
-                Dim OutWidth As Integer
-                Dim OutHeight As Integer
-
-                Dim Base1 As Single = tmpBMP.Width
-                Dim Base3 As Single = tmpBMP.Height
-
-                ' Fits the capture into the page while keeping its aspect. A 150×150 capture on a
-                ' device reporting 210×297 mm gives Width 200 and Height 287; the ratio 1 is ≤
-                ' 1.435, so it prints at 200×200 mm.
-                If Base3 / Base1 <= CDbl(Height) / CDbl(Width) Then
-                    OutWidth = Width
-                    OutHeight = Int(Base3 * Width / Base1)
-                Else
-                    OutHeight = Height
-                    OutWidth = Int(Base1 * Height / Base3)
-                End If
-
-                g.DrawImage(tmpBMP, New Rectangle(5, 5, OutWidth, OutHeight))
-                tmpBMP.Dispose()
+                ' Captures the control as currently shown, at screen pixel size, instead of
+                ' rendering it again for the printer.
+                tmpG.CopyFromScreen(Me.PointToScreen(Point.Empty), Point.Empty, tmpBMP.Size)
             Finally
-                ' The page's Graphics is the print controller's, which disposes of it after the
-                ' page; disposing of it here breaks the page.
+                If tmpG IsNot Nothing Then tmpG.Dispose()
             End Try
+
+            Dim OutWidth As Integer
+            Dim OutHeight As Integer
+
+            Dim ImgOrgWidth As Single = tmpBMP.Width
+            Dim ImgOrgHeight As Single = tmpBMP.Height
+
+            ' Fits the capture into the page while keeping its aspect. A 150×150 capture on a
+            ' device reporting 210×297 mm gives PrntWidth 200 and PrntHeight 287; the ratio 1
+            ' is ≤ 1.435, so it prints at 200×200 mm.
+            If ImgOrgHeight / ImgOrgWidth <= PrntHeight / PrntWidth Then
+                OutWidth = PrntWidth
+                OutHeight = Int(ImgOrgHeight * PrntWidth / ImgOrgWidth)
+            Else
+                OutHeight = PrntHeight
+                OutWidth = Int(ImgOrgWidth * PrntHeight / ImgOrgHeight)
+            End If
+
+            g.DrawImage(tmpBMP, New Rectangle(5, 5, OutWidth, OutHeight))
+            tmpBMP.Dispose()
 
         Catch ex As Exception
             Debug.WriteLine(ex.ToString)
