@@ -1310,49 +1310,47 @@ Public Class OzCalendar
         Try
             Dim MdfWid, MdfHgh As Integer
             ' The page's Graphics is the print controller's, which disposes of it after the page.
-            Dim g As System.Drawing.Graphics = e.Graphics
-
-                With g
-                    Dim PrntWidth, PrntHeight As Integer
-                    Dim PrntGraph As System.Drawing.Graphics
-                    ' 長さの単位をミリメートル単位として、印刷領域の幅と高さを取得 
-                    .InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
-                    ' PageUnit is set before drawing so that the DrawImage rectangle is read in
-                    ' millimetres.
-                    .PageUnit = Drawing.GraphicsUnit.Millimeter
-                    ' The printable area comes in hundredths of an inch and is taken in millimetres;
-                    ' where the printer reports none, as under Mono, the page is taken. Taking off 10
-                    ' leaves room for the 5 mm offset used in DrawImage.
-                    Dim PrntArea As RectangleF = e.PageSettings.PrintableArea
-                    If PrntArea.IsEmpty Then PrntArea = e.PageBounds
-                    PrntWidth = CInt(PrntArea.Width * 0.254) - 10
-                    PrntHeight = CInt(PrntArea.Height * 0.254) - 10
-                    Dim PrntImage As New Bitmap(MyClass.ClientRectangle.Width, MyClass.ClientRectangle.Height)
-                    PrntGraph = System.Drawing.Graphics.FromImage(PrntImage)
-                    Try
-                        ' This copies the control as shown on screen, with all its instances, into
-                        ' a bitmap the size of the client area.
-                        PrntGraph.CopyFromScreen(Me.PointToScreen(Point.Empty), Point.Empty, PrntImage.Size)
-                    Finally
-                        If Not PrntGraph Is Nothing Then
-                            CType(PrntGraph, IDisposable).Dispose()
-                        End If
-                    End Try
-                    Dim ImgOrgWidth As Single = PrntImage.Width
-                    Dim ImgOrgHeight As Single = PrntImage.Height
-                    ' The image is scaled to fit the printable area while keeping its aspect
-                    ' ratio. For example, a 228 by 196 image on a 200 by 277 area gives 0.86 <=
-                    ' 1.385, so the width is 200 and the height is Int(196 * 200 / 228) = 171.
-                    If ImgOrgHeight / ImgOrgWidth <= PrntHeight / PrntWidth Then
-                        MdfWid = PrntWidth
-                        MdfHgh = Int(ImgOrgHeight * PrntWidth / ImgOrgWidth)
-                    Else
-                        MdfHgh = PrntHeight
-                        MdfWid = Int(ImgOrgWidth * PrntHeight / ImgOrgHeight)
+            With e.Graphics
+                Dim PrntWidth, PrntHeight As Integer
+                Dim PrntGraph As System.Drawing.Graphics
+                ' 長さの単位をミリメートル単位として、印刷領域の幅と高さを取得 
+                .InterpolationMode = Drawing2D.InterpolationMode.HighQualityBicubic
+                ' PageUnit is set before drawing so that the DrawImage rectangle is read in
+                ' millimetres.
+                .PageUnit = Drawing.GraphicsUnit.Millimeter
+                ' The printable area comes in hundredths of an inch and is taken in millimetres;
+                ' where the printer reports none, as under Mono, the page is taken. Taking off 10
+                ' leaves room for the 5 mm offset used in DrawImage.
+                Dim PrntArea As RectangleF = e.PageSettings.PrintableArea
+                If PrntArea.IsEmpty Then PrntArea = e.PageBounds
+                PrntWidth = CInt(PrntArea.Width * 0.254) - 10
+                PrntHeight = CInt(PrntArea.Height * 0.254) - 10
+                Dim PrntImage As New Bitmap(MyClass.ClientRectangle.Width, MyClass.ClientRectangle.Height)
+                PrntGraph = System.Drawing.Graphics.FromImage(PrntImage)
+                Try
+                    ' This copies the control as shown on screen, with all its instances, into
+                    ' a bitmap the size of the client area.
+                    PrntGraph.CopyFromScreen(Me.PointToScreen(Point.Empty), Point.Empty, PrntImage.Size)
+                Finally
+                    If Not PrntGraph Is Nothing Then
+                        PrntGraph.Dispose()
                     End If
-                    .DrawImage(PrntImage, New Rectangle(5, 5, MdfWid, MdfHgh))
-                    PrntImage.Dispose()
-                End With
+                End Try
+                Dim ImgOrgWidth As Single = PrntImage.Width
+                Dim ImgOrgHeight As Single = PrntImage.Height
+                ' The image is scaled to fit the printable area while keeping its aspect
+                ' ratio. For example, a 228 by 196 image on a 200 by 277 area gives 0.86 <=
+                ' 1.385, so the width is 200 and the height is Int(196 * 200 / 228) = 171.
+                If ImgOrgHeight / ImgOrgWidth <= PrntHeight / PrntWidth Then
+                    MdfWid = PrntWidth
+                    MdfHgh = Int(ImgOrgHeight * PrntWidth / ImgOrgWidth)
+                Else
+                    MdfHgh = PrntHeight
+                    MdfWid = Int(ImgOrgWidth * PrntHeight / ImgOrgHeight)
+                End If
+                .DrawImage(PrntImage, New Rectangle(5, 5, MdfWid, MdfHgh))
+                PrntImage.Dispose()
+            End With
         Catch ex As Exception
             Debug.WriteLine(ex.ToString)
         End Try
