@@ -1218,7 +1218,7 @@ Partial Public Class OzCalendarBase
                     ' − 1. For dates before JapaneseCalendar.MinSupportedDateTime, GetEra throws
                     ' and the Catch ends the rebuild with the cells already cleared.
                     EraIdx = JCal.GetEra(WrkDt)
-                    If EraIdx >= 1 AndAlso EraIdx <= 5 Then
+                    If EraIdx >= 1 AndAlso EraIdx <= EraNames.Length Then
                         Ttl.Text = EraNames(EraIdx - 1) & JCal.GetYear(WrkDt).ToString & "年" & WorkMonth.ToString.PadLeft(2) & "月"
                     End If
                 End If
