@@ -528,7 +528,7 @@ Public Class OzCalendar
         End Get
         Set(ByVal Val As System.Drawing.Font)
             HF = Val
-            If HF Is Nothing Then HF = New System.Drawing.Font("MS UI gothic", 9.0!)
+            If HF Is Nothing Then HF = New System.Drawing.Font("MS UI Gothic", 9.0!)
             For Cnt As Integer = 0 To MaxCal - 1
                 Cals(Cnt)._HeaderFont = HF
             Next
