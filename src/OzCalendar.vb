@@ -1115,7 +1115,6 @@ Public Class OzCalendar
                         AddHandler ._CellLeave, AddressOf Cal_CellLeave
                         AddHandler ._PrintRequested, AddressOf Cal_PrintRequested
                         AddHandler ._MouseMove, AddressOf Cal_MouseMove
-                        ._ButtonVisible = False
                         ' The instances never print by themselves. Their print requests come to
                         ' Cal_PrintRequested, so the whole grid is printed as one image.
                         ._PrintKeyEnabled = False
